@@ -30,7 +30,7 @@ Public NotInheritable Class ClsAnalyse
         mUDCopy = pUDNbCopy
         mList = pLstFiles
         mLstDir = pLstDir
-        mCutFiles = CBool(GetSetting("CutToKey", "Config", "Cutfiles", False.ToString))
+        mCutFiles = CBool(GetSetting("CutToKey", "Config", "CutFiles", False.ToString))
         mCutOnly = CBool(GetSetting("CutToKey", "Config", "CutOnlyFreeSpace", True.ToString))
     End Sub
 
@@ -79,6 +79,10 @@ Public NotInheritable Class ClsAnalyse
     Protected Overrides Sub Run()
         Dim lFile As TFile
         Dim liTotalFileSize As ULong
+        ' Run starts before the constructor finishes, so it waits here until the scanner is given.
+        While mCanRun And msCanRun And mLstDir Is Nothing
+            Sleep(10)
+        End While
         While mCanRun And msCanRun
             If mDoAnalyse Then
                 While mDoAnalyse And mCanRun And msCanRun

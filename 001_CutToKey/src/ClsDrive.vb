@@ -185,6 +185,12 @@ Public NotInheritable Class ClsDrive
         Dim vCopy As ClsCopy
         Dim i As Integer
 
+        ' Run starts before the constructor finishes, so it waits here until the constructor has
+        ' given the list or cleared mCanRun.
+        While mCanRun And ClsBaseThread.msCanRun And mList Is Nothing
+            Me.Sleep(10)
+        End While
+
         ' Stops when either this worker or all workers (shared flag) are told to stop.
         While mCanRun = True And ClsBaseThread.msCanRun = True
 

@@ -21,4 +21,14 @@ Public Class FrmAbout
         LblDescription.Text = LblDescription.Text.Replace("%1", Environment.NewLine & "Déplace les fichiers sur des supports amovibles en optimisant l'utilisation de l'espace des disques.")
         LblAuthor.Text = LblAuthor.Text.Replace("%1", Environment.NewLine & "Jean Dupont" & Environment.NewLine & "Programmeur à ses heures perdues")
     End Sub
+
+    Private Sub LnkLblMail_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LnkLblMail.LinkClicked
+        ' Opens the mail link. Mono's shell execute never reaches xdg-open on Linux, so there it is
+        ' called directly.
+        Try
+            Process.Start(CStr(e.Link.LinkData))
+        Catch ex As System.ComponentModel.Win32Exception
+            Process.Start("xdg-open", CStr(e.Link.LinkData))
+        End Try
+    End Sub
 End Class
