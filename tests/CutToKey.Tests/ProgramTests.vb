@@ -82,31 +82,36 @@ Public Class ProgramTests
     End Sub
 
     ''' <summary>
-    ''' Starts the analysis of two sources onto drive E:, then makes E: busy so that the queue
-    ''' stays as the analysis builds it. Here the scan sees only Unix paths, which TFile's Windows
-    ''' rules refuse, so the test hands on what the scan finds on Windows; holding the scan's
-    ''' folder queue (pFolders, released by the caller) keeps the scan running meanwhile.
+    ''' Starts the analysis of two sources onto drive E:, makes E: busy so that the queue stays as
+    ''' the analysis builds it, then runs pTest with the window and what the scan hands on. Here
+    ''' the scan sees only Unix paths, which TFile's Windows rules refuse, so the test hands on what
+    ''' the scan finds on Windows; holding the scan's folder queue (the third argument, which
+    ''' pTest may release and take again) keeps the scan running meanwhile.
     ''' </summary>
-    Private Function StartAnalysis(ByVal pFrm As FrmPrinc, ByRef pFolders As Object) As ClsFifoFile
-        Dim lSecond As String = Directory.CreateDirectory(Path.Combine(Root, "b")).FullName
-        AddSource(pFrm, Root)
-        AddSource(pFrm, lSecond)
-        Dim lDrive As ClsDrive = AddDrive(pFrm, "E:\")
-        Dim lScan = CType(Field(pFrm, "mLstDir"), ClsScandir)
-        pFolders = Field(lScan, "mLstPath")
-        Monitor.Enter(pFolders)
-        pFrm.CmdStart.PerformClick()
-        Assert.Equal(Root & ";" & lSecond, lScan.Path)
-        lDrive.Copy = New BusyCopy
-        Return CType(Field(lScan, "mLstFile"), ClsFifoFile)
-    End Function
+    Private Sub WithAnalysis(ByVal pTest As Action(Of FrmPrinc, ClsFifoFile, Object))
+        Using lFrm = OpenMain()
+            Dim lSecond As String = Directory.CreateDirectory(Path.Combine(Root, "b")).FullName
+            AddSource(lFrm, Root)
+            AddSource(lFrm, lSecond)
+            Dim lDrive As ClsDrive = AddDrive(lFrm, "E:\")
+            Dim lScan = CType(Field(lFrm, "mLstDir"), ClsScandir)
+            Dim lFolders As Object = Field(lScan, "mLstPath")
+            Monitor.Enter(lFolders)
+            Try
+                lFrm.CmdStart.PerformClick()
+                Assert.Equal(Root & ";" & lSecond, lScan.Path)
+                lDrive.Copy = New BusyCopy
+                pTest(lFrm, CType(Field(lScan, "mLstFile"), ClsFifoFile), lFolders)
+            Finally
+                If Monitor.IsEntered(lFolders) Then Monitor.Exit(lFolders)
+            End Try
+        End Using
+    End Sub
 
     <Fact>
     Public Sub Job04_StartQueuesTheScannedFilesBySizeAndStopEmptiesTheQueue()
-        Dim lFolders As Object = Nothing
-        Using lFrm = OpenMain()
-            Try
-                Dim lFound As ClsFifoFile = StartAnalysis(lFrm, lFolders)
+        WithAnalysis(
+            Sub(lFrm, lFound, lFolders)
                 lFound.PushData(MakeFile("C:\src\b.txt", 3000))
                 lFound.PushData(MakeFile("C:\src\a.txt", 5))
                 lFound.PushData(MakeFile("C:\src\c.txt", 3000))
@@ -124,18 +129,14 @@ Public Class ProgramTests
                 Assert.Empty(lList)
                 Assert.False(CType(Field(lFrm, "mAnalyse"), ClsAnalyse).DoAnalyse)
                 Assert.Equal("&Attente", lFrm.CmdStart.Text)
-            Finally
-                If Monitor.IsEntered(lFolders) Then Monitor.Exit(lFolders)
-            End Try
-        End Using
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub Restart_EmptiesTheQueueAndScansAgain()
-        Dim lFolders As Object = Nothing
-        Using lFrm = OpenMain()
-            Try
-                StartAnalysis(lFrm, lFolders).PushData(MakeFile("C:\src\a.txt", 5))
+        WithAnalysis(
+            Sub(lFrm, lFound, lFolders)
+                lFound.PushData(MakeFile("C:\src\a.txt", 5))
                 Dim lList = CType(Field(lFrm, "mList"), SortedList)
                 Assert.True(WaitFor(Function() lList.Count = 1))
                 Dim lScan As Object = Field(lFrm, "mLstDir")
@@ -148,10 +149,7 @@ Public Class ProgramTests
                 Assert.Empty(lList)
                 Assert.True(CBool(Field(lScan, "ThreadRun")))
                 Assert.True(CType(Field(lFrm, "mAnalyse"), ClsAnalyse).DoAnalyse)
-            Finally
-                If Monitor.IsEntered(lFolders) Then Monitor.Exit(lFolders)
-            End Try
-        End Using
+            End Sub)
     End Sub
 
     <Fact>
