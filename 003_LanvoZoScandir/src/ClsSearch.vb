@@ -522,8 +522,8 @@ Public NotInheritable Class ClsScandir
     ''' </summary>
     Private CanThreadRun As Boolean = True
     ''' <summary>
-    ''' Set True by the scan thread once it begins walking, and False in its Finally block. GetNext
-    ''' and RestartAnalyse wait on it.
+    ''' Set True by StartThread just before it starts the scan thread, and False in the thread's
+    ''' Finally block. GetNext and RestartAnalyse wait on it.
     ''' </summary>
     Private ThreadRun As Boolean = False
     Private ThreadScandir As Threading.Thread = Nothing
@@ -923,6 +923,7 @@ Public NotInheritable Class ClsScandir
         CanThreadRun = True
         ' CanThreadRun is set True just before Start, so a stop request from before this point is
         ' discarded.
+        ThreadRun = True
         ThreadScandir.Start()
     End Sub
     ''' <summary>
@@ -930,8 +931,8 @@ Public NotInheritable Class ClsScandir
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub StopThread()
-        ' Nothing is signalled when the thread has not set ThreadRun yet. The patterns and the
-        ' thread reference are still cleared.
+        ' Nothing is signalled when no scan thread has been started. The patterns and the thread
+        ' reference are still cleared.
         If ThreadRun Then
             'Arrete le thread
             CanThreadRun = False

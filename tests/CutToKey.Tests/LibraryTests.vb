@@ -107,23 +107,22 @@ Public Class LibraryTests
             File.WriteAllText(Path.Combine(lDir, "y.log"), "y")
         Next
         Dim lScan As New ClsScandir With {.Path = "C:\b;C:\a", .ExtInclude = "*.txt", .ExtExclude = "*.tmp"}
+        ' GetNext is called straight after the start and the restart: it must wait for the scan.
         lScan.StartAnalyse()
-        Assert.True(WaitFor(Function() lScan.NbFileRemain = 2 AndAlso lScan.GetNext(False, False).FileName <> " "))
-        Assert.Equal(4, lScan.NbDirElapsed)
-        Assert.Equal(0, lScan.NbDirRemain)
         Assert.Equal(Path.Combine(Root, "C:\a", "x.txt"), lScan.GetNext().FileName)
         Assert.Equal(Path.Combine(Root, "C:\b", "x.txt"), lScan.GetNext().FileName)
         Assert.Equal("", lScan.GetNext().FileName)
+        Assert.Equal(4, lScan.NbDirElapsed)
+        Assert.Equal(0, lScan.NbDirRemain)
         Assert.Equal(2, lScan.NbFileElapsed)
         Assert.Equal(2, lScan.NbFileTotal)
 
         lScan.SRep = False
         lScan.RestartAnalyse()
-        Assert.True(WaitFor(Function() lScan.NbFileRemain = 2 AndAlso lScan.GetNext(False, False).FileName <> " "))
+        Assert.Equal(Path.Combine(Root, "C:\a", "x.txt"), lScan.GetNext().FileName)
+        Assert.Equal(Path.Combine(Root, "C:\b", "x.txt"), lScan.GetNext().FileName)
+        Assert.Equal("", lScan.GetNext().FileName)
         Assert.Equal(2, lScan.NbDirElapsed)
-        Assert.Equal(0, lScan.NbFileElapsed)
-        lScan.StopAnalyse()
-        Assert.Equal(0, lScan.NbFileRemain)
     End Sub
 
     <Fact>
