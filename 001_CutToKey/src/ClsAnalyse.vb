@@ -79,8 +79,9 @@ Public NotInheritable Class ClsAnalyse
     Protected Overrides Sub Run()
         Dim lFile As TFile
         Dim liTotalFileSize As ULong
-        ' Run starts before the constructor finishes, so it waits here until the scanner is given.
-        While mCanRun And msCanRun And mLstDir Is Nothing
+        ' Run starts before the constructor finishes, so it waits here until the list and the
+        ' scanner are given.
+        While mCanRun And msCanRun And (mList Is Nothing Or mLstDir Is Nothing)
             Sleep(10)
         End While
         While mCanRun And msCanRun
@@ -158,12 +159,14 @@ Public NotInheritable Class ClsAnalyse
             Dim liGroup As Integer = 0
             ' Files of equal size get a distinct trailing character starting at Chr(33).
             ' SortedList returns Nothing for a missing key, so the first free suffix is used.
-            ' Chr(160) is skipped.
-            While mList.Item(lIndex & Chr(liGroup + 33)) IsNot Nothing
-                liGroup += 1
-                If liGroup = 127 Then liGroup = 128
-            End While
-            mList.Add(lIndex & Chr(liGroup + 33), lFile)
+            ' Chr(160) is skipped. The list is locked as the drive threads and the window lock it.
+            SyncLock mList
+                While mList.Item(lIndex & Chr(liGroup + 33)) IsNot Nothing
+                    liGroup += 1
+                    If liGroup = 127 Then liGroup = 128
+                End While
+                mList.Add(lIndex & Chr(liGroup + 33), lFile)
+            End SyncLock
         End While
         Return True
     End Function

@@ -21,9 +21,9 @@ Public MustInherit Class ClsBaseThread
     Protected Friend Shared msFinalize As Boolean = False
     ''' <summary>
     ''' Holds the live threads. Each thread adds itself when it starts and removes itself after
-    ''' EndThread.
+    ''' EndThread; the list is synchronized because threads start and end at the same time.
     ''' </summary>
-    Protected Friend Shared msLstThreads As New ArrayList
+    Protected Friend Shared msLstThreads As ArrayList = ArrayList.Synchronized(New ArrayList)
     Protected Friend mCanRun As Boolean = True
     Protected Friend mThreadRun As Boolean = False
     Protected Friend mFinalize As Boolean = False

@@ -26,13 +26,19 @@ Public NotInheritable Class ClsCopy
 #Region "Constructor and Destructor"
     Public Sub New(ByVal pFileSrc As TFile, ByVal pDest As ClsDrive)
         MyBase.New("Copie du fichier : " & pFileSrc.FileName)
-        If Not pFileSrc.IsExist Then Throw New MissingFieldException("ClsCopy", "pFileSrc")
-        If pDest Is Nothing Then Throw New MissingFieldException("ClsCopy", "pDest")
-        mDriveDest = pDest
-        mFileSrc = pFileSrc
-        Sleep(10)
-        If mDriveDest.GetFreeSpace(True).CompareTo(Convert.ToUInt64(mFileSrc.Length)) < 0 Then _
-            Throw New InvalidOperationException("Impossible de copier """ & mFileSrc.FileName & """ sur le lecteur """ & mDriveDest.DriveLetter & """, espace disque insuffisant.")
+        Try
+            If Not pFileSrc.IsExist Then Throw New MissingFieldException("ClsCopy", "pFileSrc")
+            If pDest Is Nothing Then Throw New MissingFieldException("ClsCopy", "pDest")
+            mDriveDest = pDest
+            mFileSrc = pFileSrc
+            Sleep(10)
+            If mDriveDest.GetFreeSpace(True).CompareTo(Convert.ToUInt64(mFileSrc.Length)) < 0 Then _
+                Throw New InvalidOperationException("Impossible de copier """ & mFileSrc.FileName & """ sur le lecteur """ & mDriveDest.DriveLetter & """, espace disque insuffisant.")
+        Catch
+            ' The thread started by the base constructor is disposed, so Run ends without a copy.
+            Dispose()
+            Throw
+        End Try
         mDriveDest.Copy = Me
         Sleep(100)
         ' Clearing mCanRun is the start signal: it ends the wait loop in Run, which then performs
@@ -49,37 +55,45 @@ Public NotInheritable Class ClsCopy
         ' Reads four clusters at a time, e.g. 4096-byte clusters give 16384 bytes.
         Dim liBufferSize As Integer = mDriveDest.GetClusterSize("") * 4
         Dim lBytes(liBufferSize - 1) As Byte
-        Dim lsrcFs As New FileStream(mFileSrc.FileName, FileMode.Open)
+        ' Opened for reading only, so a read-only source, or one that another reader holds open,
+        ' moves too.
+        Dim lsrcFs As New FileStream(mFileSrc.FileName, FileMode.Open, FileAccess.Read)
         Dim lSrcReader As New BinaryReader(lsrcFs)
         Dim ldestFs As New FileStream(lDestFile, FileMode.Create)
         Dim lDestWriter As New BinaryWriter(ldestFs)
-        mTotalFileSize = lSrcReader.BaseStream.Length
-        mElapsedFileSize = 0
-        mStartTime = Environment.TickCount
-        Do
-            ' The last chunk shrinks to what remains, so a 40000-byte file reads 16384, 16384,
-            ' then 7232. A zero-length file does one empty read and creates an empty destination.
-            If (mTotalFileSize - mElapsedFileSize) < liBufferSize Then
-                liBufferSize = CInt(mTotalFileSize - mElapsedFileSize)
-                ReDim lBytes(liBufferSize - 1)
-            End If
-            lBytes = lSrcReader.ReadBytes(liBufferSize)
-            mElapsedFileSize += liBufferSize
-            lDestWriter.Write(lBytes)
-            lDestWriter.Flush()
-        Loop While mTotalFileSize > mElapsedFileSize
-        ' Closed before the timestamps are set and the source is deleted, because Windows refuses
-        ' to delete a file this process still holds open.
-        lSrcReader.Close()
-        lsrcFs.Close()
-        lDestWriter.Close()
-        ldestFs.Close()
+        Try
+            mTotalFileSize = lSrcReader.BaseStream.Length
+            mElapsedFileSize = 0
+            mStartTime = Environment.TickCount
+            Do
+                ' The last chunk shrinks to what remains, so a 40000-byte file reads 16384,
+                ' 16384, then 7232. A zero-length file does one empty read and creates an empty
+                ' destination.
+                If (mTotalFileSize - mElapsedFileSize) < liBufferSize Then
+                    liBufferSize = CInt(mTotalFileSize - mElapsedFileSize)
+                    ReDim lBytes(liBufferSize - 1)
+                End If
+                lBytes = lSrcReader.ReadBytes(liBufferSize)
+                mElapsedFileSize += liBufferSize
+                lDestWriter.Write(lBytes)
+                lDestWriter.Flush()
+            Loop While mTotalFileSize > mElapsedFileSize
+        Finally
+            ' Closed before the timestamps are set and the source is deleted, because Windows
+            ' refuses to delete a file this process still holds open, and after a read or write
+            ' error too, so neither file stays locked.
+            lSrcReader.Close()
+            lsrcFs.Close()
+            lDestWriter.Close()
+            ldestFs.Close()
+        End Try
         Dim finfo As New FileInfo(lDestFile)
         finfo.LastWriteTime = File.GetLastWriteTime(mFileSrc.FileName)
         finfo.LastAccessTime = File.GetLastAccessTime(mFileSrc.FileName)
         finfo.CreationTime = File.GetCreationTime(mFileSrc.FileName)
         ' The source is deleted only after a full copy, so any earlier exception leaves it in
-        ' place.
+        ' place. Its read-only attribute is cleared first, since Windows refuses to delete it.
+        File.SetAttributes(mFileSrc.FileName, FileAttributes.Normal)
         File.Delete(mFileSrc.FileName)
     End Sub
 
@@ -160,7 +174,8 @@ Public NotInheritable Class ClsCopy
                 Sleep(100)
             End While
             lFile = mFileSrc
-            If lFile.IsExist Then
+            ' A copy whose constructor failed is disposed and copies nothing.
+            If Not mFinalize AndAlso lFile.IsExist Then
                 ' Free space is checked again because other copies may have used it since the
                 ' constructor's check.
                 If Convert.ToUInt64(lFile.Length).CompareTo(mDriveDest.GetFreeSpace(True)) <= 0 Then MoveFile()
@@ -179,8 +194,8 @@ Public NotInheritable Class ClsCopy
             End With
             If Show(ex, "Erreur dans le thread " & mDriveDest.DriveLetter, "La copie du fichier """ & mDriveDest.DriveLetter.Substring(0, 1) & mFileSrc.FileName.Substring(1) & """ est peut-être incomplète, voulez-vous supprimer le fichier copié ?", lParam, "Si ce problème persiste, vous pouvez contacter l'auteur de ce programme à l'adresse contact@program.example", MessageBoxIcon.Question, MessageBoxButtons.YesNo, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
                 If IO.File.Exists(mDriveDest.DriveLetter.Substring(0, 1) & mFileSrc.FileName.Substring(1)) Then
-                    ' Streams left open by a failed MoveFile keep the file locked until they are
-                    ' finalized, so collecting first lets the delete succeed.
+                    ' MoveFile closes its streams even when it fails. Collecting first still lets
+                    ' finalizers release any other handle left on the file before the delete.
                     GC.Collect()
                     GC.WaitForPendingFinalizers()
                     Try
@@ -200,7 +215,8 @@ Public NotInheritable Class ClsCopy
     Protected Overrides Sub EndThread()
         SyncLock Me
             mFileSrc.FileName = "Erreur"
-            mDriveDest.Copy = Nothing
+            ' A constructor that failed before taking the drive leaves none to detach from.
+            If mDriveDest IsNot Nothing Then mDriveDest.Copy = Nothing
             mDriveDest = Nothing
         End SyncLock
     End Sub

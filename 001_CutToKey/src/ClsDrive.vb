@@ -54,8 +54,10 @@ Public NotInheritable Class ClsDrive
     Public ReadOnly Property FileToMove() As String
         Get
             If mDriveLetter = "" Then Return ""
-            If mCopy Is Nothing Then Return ""
-            Return mCopy.ActFileCopy.FileTitle
+            ' Read once, because the worker may clear mCopy between the test and the use.
+            Dim vCopy As ICopy = mCopy
+            If vCopy Is Nothing Then Return ""
+            Return vCopy.ActFileCopy.FileTitle
         End Get
     End Property
 
@@ -77,10 +79,11 @@ Public NotInheritable Class ClsDrive
         If mThreadRun = False Or mDriveLetter = "" Then
             Return "!Error"
         End If
-        If mCopy Is Nothing Then
+        Dim vCopy As ICopy = mCopy
+        If vCopy Is Nothing Then
             Return mDriveLetter & " " & GetSize(mDriveSpace)
         Else
-            Return mDriveLetter & " " & GetSize(mDriveSpace) & " " & mCopy.ActFileCopy.FileTitle
+            Return mDriveLetter & " " & GetSize(mDriveSpace) & " " & vCopy.ActFileCopy.FileTitle
         End If
     End Function
 

@@ -297,7 +297,10 @@ Public Class FrmPrinc
             ' Stopping empties the queue at once. The button stays disabled until the timer sees
             ' that the analysis can stop.
             If mAnalyse.DoAnalyse Then
-                mList.Clear()
+                ' Cleared under the lock that the analysis and the drive threads take.
+                SyncLock mList
+                    mList.Clear()
+                End SyncLock
                 mAnalyse.DoAnalyse = False
                 CmdStart.Text = "&Attente"
                 CmdStart.Enabled = False
@@ -311,7 +314,9 @@ Public Class FrmPrinc
     Private Sub CmdRestart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdRestart.Click
         ' The old scan must drain before a new one starts.
         mLstDir.StopAnalyse()
-        mList.Clear()
+        SyncLock mList
+            mList.Clear()
+        End SyncLock
         mAnalyse.DoAnalyse = False
         ' Loops until the analysis reports it has stopped and the scanner has no file left,
         ' meaning GetNext returns an empty name. The queue is cleared on every pass because the
@@ -320,7 +325,9 @@ Public Class FrmPrinc
             Application.DoEvents()
             CmdRestart.Enabled = False
             CmdStart.Enabled = False
-            mList.Clear()
+            SyncLock mList
+                mList.Clear()
+            End SyncLock
         End While
         Dim lstr_St As String = ""
         Dim s As String = ""
@@ -399,7 +406,9 @@ Public Class FrmPrinc
             End If
             ' When no analysis is running, the queue is always emptied.
             If Not mAnalyse.DoAnalyse Then
-                If mList.Count > 0 Then mList.Clear()
+                SyncLock mList
+                    If mList.Count > 0 Then mList.Clear()
+                End SyncLock
             End If
 
             ' The copy view is rebuilt on every tick. Only copy threads with an existing current

@@ -61,7 +61,9 @@ Public NotInheritable Class ClsDescriptions
             Next
         ElseIf TypeOf pEx Is System.Xml.XmlException Then
             ' Item(String) returns the first parameter whose name contains the text. This
-            ' means "file" would also match a parameter named "filename".
+            ' means "file" would also match a parameter named "filename". Without parameters
+            ' there is no file name, and the line and position are still given.
+            If pParams Is Nothing Then pParams = New ColParams
             lParam = pParams.Item("filename")
             If lParam.Objet Is Nothing Then lParam = pParams.Item("file")
             If lParam.Objet Is Nothing Then
@@ -88,13 +90,18 @@ Public NotInheritable Class ClsDescriptions
         ElseIf TypeOf pObj Is Array Then
             ' The element type shown is that of the first element, not the array's declared
             ' type. For example, an Object() whose first item is "a" reports System.String.
-            lsRet = "Array de " + CType(pObj, Array).GetValue(0).GetType.FullName + VbCrLf
+            ' An empty array, or one whose first element is Nothing, reports its declared type.
+            lscol = CType(pObj, Array).Cast(Of Object).FirstOrDefault()
+            lsRet = "Array de " + If(lscol Is Nothing, pObj.GetType.GetElementType, lscol.GetType).FullName + VbCrLf
             lsRet += "    Length = " + CType(pObj, Array).Length.ToString + VbCrLf
             lsRet += "    Eléments :"
-            For ii = 0 To CType(pObj, Array).Length - 1
+            ii = 0
+            ' Enumerating also lists the elements of an array of several dimensions, row by row.
+            For Each lscol In CType(pObj, Array)
                 ' Each element goes back through the full describer search, so nested
                 ' collections and exceptions are described recursively.
-                lsRet += VbCrLf + "    " + ii.ToString + ":" + Description(CType(pObj, Array).GetValue(ii))
+                lsRet += VbCrLf + "    " + ii.ToString + ":" + Description(lscol)
+                ii += 1
             Next
         ElseIf TypeOf pObj Is ArrayList Then
             lsRet = "ArrayList" + VbCrLf
@@ -242,7 +249,7 @@ Public NotInheritable Class ClsDescriptions
         Dim lcsharp As [System].Type
         Dim lIexc As IException = Nothing
 
-        For Each lcsharp In pAssemb.GetTypes
+        For Each lcsharp In GetTypes(pAssemb)
             ' The interface is matched by name, ignoring case, so an IException from another
             ' namespace also matches. That case fails the cast below and is skipped.
             If lcsharp.GetInterface("IException", True) IsNot Nothing And lcsharp.IsClass Then
@@ -272,7 +279,7 @@ Public NotInheritable Class ClsDescriptions
         Dim lcsharp As [System].Type
         Dim lIexc As IException = Nothing
 
-        For Each lcsharp In pAssemb.GetTypes
+        For Each lcsharp In GetTypes(pAssemb)
             If lcsharp.GetInterface("IException", True) IsNot Nothing And lcsharp.IsClass Then
                 Try
                     lIexc = CType(pAssemb.CreateInstance(lcsharp.ToString()), IException)
@@ -297,7 +304,7 @@ Public NotInheritable Class ClsDescriptions
         Dim lcsharp As [System].Type
         Dim lIexc As IException = Nothing
 
-        For Each lcsharp In pAssemb.GetTypes
+        For Each lcsharp In GetTypes(pAssemb)
             If lcsharp.GetInterface("IException", True) IsNot Nothing And lcsharp.IsClass Then
                 Try
                     lIexc = CType(pAssemb.CreateInstance(lcsharp.ToString()), IException)
@@ -314,6 +321,18 @@ Public NotInheritable Class ClsDescriptions
 
         Return ""
 
+    End Function
+
+    ''' <summary>
+    ''' The types of an assembly. An assembly with a dependency that cannot be loaded gives none,
+    ''' so the describer search skips it.
+    ''' </summary>
+    Private Shared Function GetTypes(ByVal pAssemb As [Assembly]) As [System].Type()
+        Try
+            Return pAssemb.GetTypes
+        Catch ex As ReflectionTypeLoadException
+            Return New [System].Type() {}
+        End Try
     End Function
 
 #End Region

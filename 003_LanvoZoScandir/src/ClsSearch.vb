@@ -242,13 +242,13 @@ Public NotInheritable Class ClsFifoStr
         SyncLock mPile
             Dim Str As String
             ' The whole queue is emptied into a SortedList keyed by the string, then refilled in
-            ' key order, all under the mPile lock.
+            ' key order, all under the mPile lock. A string already present is kept once.
             Dim Lst As SortedList = New SortedList
             With mPile
                 'Controle la longueur 
                 If .Count = 0 Then Exit Sub
                 Do While .Count > 0
-                    Str = CStr(.Dequeue) : Lst.Add(Str, Str)
+                    Str = CStr(.Dequeue) : If Lst.Item(Str) Is Nothing Then Lst.Add(Str, Str)
                 Loop
                 .Clear()
                 ' Each pass takes index 0, the smallest remaining key, so the queue ends up in
@@ -457,8 +457,9 @@ Public NotInheritable Class ClsFifoPath
             With ObjQueue
                 Do While .Count > 0
                     Key = CType(.Dequeue, TPath)
-                    ' The key is the lowercase Path, so folders sort without regard to case.
-                    Lst.Add(Key.Path.ToLower, Key)
+                    ' The key is the lowercase Path, so folders sort without regard to case. A
+                    ' folder queued twice, such as a root repeated or inside another, is kept once.
+                    If Lst.Item(Key.Path.ToLower) Is Nothing Then Lst.Add(Key.Path.ToLower, Key)
                 Loop
                 Do While Lst.Count > 0
                     .Enqueue(Lst.GetByIndex(0))
@@ -1006,6 +1007,8 @@ Public NotInheritable Class ClsScandir
             Threading.Thread.Sleep(1000)
             CurrentFile = mLstFile.PopData(DelElement)
         Loop
+        ' A scan that ended after the last pop may have queued its last files just before.
+        If CurrentFile.FileName = "" And Not ThreadRun Then CurrentFile = mLstFile.PopData(DelElement)
         'Control du caractère bloquant
         'Peut sortire car le thread est terminé
         If CurrentFile.FileName = "" And ThreadRun Then CurrentFile.FileName = " "

@@ -130,7 +130,9 @@ Public Structure TFile
 
         Try
             Dim s(CInt(Length - 1)) As Byte
-            iStream = New System.IO.FileStream(mFileName, System.IO.FileMode.Open)
+            ' Opened for reading only, as GetCrc32 does, so a read-only file or one that another
+            ' reader holds open is hashed too.
+            iStream = New System.IO.FileStream(mFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
             Dim md5hash As New System.Security.Cryptography.MD5CryptoServiceProvider()
             Dim m() As Byte = md5hash.ComputeHash(iStream)
             mMD5 = ""

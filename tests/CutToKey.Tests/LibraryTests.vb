@@ -56,6 +56,16 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub Job12_ParametersAreDescribedByTheDescribersOfEveryLoadedAssembly()
+        ' A loaded assembly whose dependency is gone has no describer to give and is skipped.
+        Dim lSave As Reflection.Emit.AssemblyBuilderAccess = Reflection.Emit.AssemblyBuilderAccess.Save
+        Dim lDep = AppDomain.CurrentDomain.DefineDynamicAssembly(New Reflection.AssemblyName("CtkDep"), lSave, Root)
+        Dim lBase As Type = lDep.DefineDynamicModule("CtkDep.dll").DefineType("CtkBase", Reflection.TypeAttributes.Public).CreateType()
+        lDep.Save("CtkDep.dll")
+        Dim lBroken = AppDomain.CurrentDomain.DefineDynamicAssembly(New Reflection.AssemblyName("CtkBroken"), lSave, Root)
+        lBroken.DefineDynamicModule("CtkBroken.dll").DefineType("CtkDerived", Reflection.TypeAttributes.Public, lBase).CreateType()
+        lBroken.Save("CtkBroken.dll")
+        File.Delete("CtkDep.dll")
+        Reflection.Assembly.LoadFrom("CtkBroken.dll")
         MakeFile("C:\src\a.txt", 5)
         Dim lParams As New ColParams
         lParams.Add("Fichier", New TFile("C:\src\a.txt"))
@@ -93,6 +103,8 @@ Public Class LibraryTests
     Public Sub ObjectDescriptionsListArraysAndEnumerables()
         Dim lDesc As New ClsDescriptions
         Assert.Equal("Array de System.String" & NL & "    Length = 2" & NL & "    Eléments :" & NL & "    0:a" & NL & "    1:b", lDesc.GetDescription(New Object() {"a", "b"}))
+        Assert.Equal("Array de System.Object" & NL & "    Length = 2" & NL & "    Eléments :" & NL & "    0:<nothing>" & NL & "    1:b", lDesc.GetDescription(New Object() {Nothing, "b"}))
+        Assert.Equal("Array de System.Int32" & NL & "    Length = 4" & NL & "    Eléments :" & NL & "    0:1" & NL & "    1:2" & NL & "    2:3" & NL & "    3:4", lDesc.GetDescription(New Integer(,) {{1, 2}, {3, 4}}))
         Assert.Equal("IEnumerable" & NL & "    0 : 1" & NL & "    1 : 2", lDesc.GetDescription(New Queue(New Integer() {1, 2})))
         Assert.Equal("", lDesc.GetDescription(42))
     End Sub
@@ -134,7 +146,9 @@ Public Class LibraryTests
         Assert.Equal(".txt", lFile.FileExt)
         Assert.Equal(Root, lFile.FilePath)
         Assert.Equal(&H352441C2, lFile.GetCrc32())
-        Assert.Equal("900150983CD24FB0D6963F7D28E17F72", lFile.GetMD5())
+        Using lReader As New FileStream(lFile.FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.Equal("900150983CD24FB0D6963F7D28E17F72", lFile.GetMD5())
+        End Using
         Dim lTime As New Date(2002, 3, 4, 5, 6, 7)
         lFile.ModifiedDate = lTime
         Assert.Equal(lTime, lFile.ModifiedDate)
@@ -186,7 +200,7 @@ Public Class LibraryTests
         Assert.Null(lRing.GetItem())
 
         Dim lStrings As New ClsFifoStr
-        Dim lWords As String() = {"b", "c", "a"}
+        Dim lWords As String() = {"b", "c", "a", "b"}
         lStrings.PushData(lWords)
         lStrings.Sorted()
         Dim lMoved As New ClsFifoStr

@@ -125,7 +125,22 @@ Public Class ProgramTests
                 Assert.True(WaitFor(Function() lFrm.CmdStart.Text = "&Arreter" AndAlso lFrm.CmdRestart.Enabled))
                 Assert.Equal(CtlAnim.EEtat.Scan, lFrm.Anim.Etat)
 
+                ' "Arreter" waits for a drive thread that holds the queue before it empties it.
+                Dim lHeld As Integer = -1
+                Dim lLocked As New ManualResetEvent(False)
+                Dim lDriveThread As New Thread(
+                    Sub()
+                        SyncLock lList
+                            lLocked.Set()
+                            Thread.Sleep(300)
+                            lHeld = lList.Count
+                        End SyncLock
+                    End Sub)
+                lDriveThread.Start()
+                lLocked.WaitOne()
                 lFrm.CmdStart.PerformClick()
+                lDriveThread.Join()
+                Assert.Equal(3, lHeld)
                 Assert.Empty(lList)
                 Assert.False(CType(Field(lFrm, "mAnalyse"), ClsAnalyse).DoAnalyse)
                 Assert.Equal("&Attente", lFrm.CmdStart.Text)
@@ -164,10 +179,13 @@ Public Class ProgramTests
         File.SetLastWriteTime(lBig.FileName, lTime)
         Dim lList As New SortedList From {{"1", MakeFile("C:\src\small.txt", 10)}, {"2", lBig}, {"3", lHuge}}
 
-        Dim lDrive As New ClsDrive("E:\", lList)
-        Assert.True(WaitFor(Function() File.Exists("E:\src\big.txt")))
-        Assert.True(File.Exists("C:\src\small.txt"))
-        Assert.True(WaitFor(Function() lList.Count = 1 AndAlso ClsDrive.GetNbCopy = 0 AndAlso File.Exists("E:\src\small.txt")))
+        ' Another reader holds the big file open while it is moved.
+        Using lReader As New FileStream(lBig.FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Dim lDrive As New ClsDrive("E:\", lList)
+            Assert.True(WaitFor(Function() File.Exists("E:\src\big.txt")))
+            Assert.True(File.Exists("C:\src\small.txt"))
+            Assert.True(WaitFor(Function() lList.Count = 1 AndAlso ClsDrive.GetNbCopy = 0 AndAlso File.Exists("E:\src\small.txt")))
+        End Using
         Assert.Equal(lHuge, lList("3"))
         Assert.Equal(lBytes, File.ReadAllBytes("E:\src\big.txt"))
         Assert.Equal(lTime, File.GetLastWriteTime("E:\src\big.txt"))
@@ -262,7 +280,8 @@ Public Class ProgramTests
 
     <Fact>
     Public Sub Job08_FailedMoveOffersToDeleteThePartialCopy()
-        ' A pipe has no length: the move fails once the target file is created.
+        ' A pipe has no length: the move fails once the target file is created. The pipe is held
+        ' open, so the move opens it without waiting for a writer.
         Assert.Equal(0, MakeFifo("C:\src\pipe.txt", &O600))
         Dim lSaid As String = Nothing
         Dim lCopied As Boolean = False
@@ -271,8 +290,10 @@ Public Class ProgramTests
                    lSaid = Find(f, "LblMessage").Text
                    lCopied = File.Exists("E:\src\pipe.txt")
                End Sub)
-        Dim lDrive As New ClsDrive("E:\", New SortedList From {{"1", New TFile("C:\src\pipe.txt")}})
-        Assert.True(WaitFor(Function() lSaid IsNot Nothing AndAlso ClsDrive.GetNbCopy = 0))
+        Using lWriter As New FileStream("C:\src\pipe.txt", FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite)
+            Dim lDrive As New ClsDrive("E:\", New SortedList From {{"1", New TFile("C:\src\pipe.txt")}})
+            Assert.True(WaitFor(Function() lSaid IsNot Nothing AndAlso ClsDrive.GetNbCopy = 0))
+        End Using
         Assert.Equal("La copie du fichier ""E:\src\pipe.txt"" est peut-être incomplète, voulez-vous supprimer le fichier copié ?", lSaid)
         Assert.True(lCopied)
         Assert.False(File.Exists("E:\src\pipe.txt"))
