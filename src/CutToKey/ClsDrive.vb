@@ -102,7 +102,7 @@ Public NotInheritable Class ClsDrive
 
     Private Function GetDiskSpace() As ULong
         SyncLock Me
-            If mDriveLetter = "" Then Return Convert.ToUInt64(0)
+            If mDriveLetter = "" Then Return 0UL
             Dim vDisks As System.Management.ManagementObjectCollection
             Dim vDisk As System.Management.ManagementObject
             Dim vDiskClass As System.Management.ManagementClass
@@ -125,14 +125,13 @@ Public NotInheritable Class ClsDrive
                 ' Get() reloads the instance so FreeSpace is current rather than the value
                 ' from enumeration time.
                 mDisk.Get()
-                Dim vLastValue As ULong = CType(mDisk("FreeSpace"), ULong)
-                mDriveSpace = vLastValue
-                Return vLastValue
+                mDriveSpace = CType(mDisk("FreeSpace"), ULong)
+                Return mDriveSpace
             Else
                 ' Drive not found: free space is 0, so only zero-length files pass the fit
                 ' test in Run.
-                mDriveSpace = Convert.ToUInt64(0)
-                Return Convert.ToUInt64(0)
+                mDriveSpace = 0UL
+                Return 0UL
             End If
         End SyncLock
     End Function
@@ -150,10 +149,10 @@ Public NotInheritable Class ClsDrive
     ''' <param name="pRoot">Nom du root (par defaut le drive ex. c:)</param>
     ''' <returns>Taille du cluster</returns>
     Public Function GetClusterSize(Optional ByVal pRoot As String = "") As Integer
-        Dim vSPC As Integer
-        Dim vNFC As Integer
-        Dim vSPC2 As Integer
-        Dim vNFC2 As Integer
+        Dim vSectorsPerCluster As Integer
+        Dim vBytesPerSector As Integer
+        Dim vFreeClusters As Integer
+        Dim vTotalClusters As Integer
 
         ' Returns 0 when there is neither a drive letter nor an explicit root.
         If mDriveLetter.Length() < 2 And pRoot = "" Then Return 0
@@ -165,10 +164,10 @@ Public NotInheritable Class ClsDrive
         End If
 
         Dim vPathName As String = vTmpRoot & vbNullChar
-        GetDiskCluster(vPathName, vSPC, vNFC, vSPC2, vNFC2)
+        GetDiskCluster(vPathName, vSectorsPerCluster, vBytesPerSector, vFreeClusters, vTotalClusters)
 
         ' Sectors per cluster times bytes per sector, e.g. 8 * 512 = 4096.
-        Return vSPC * vNFC
+        Return vSectorsPerCluster * vBytesPerSector
     End Function
 
     'API Function: GetDiskFreeSpace
@@ -280,7 +279,7 @@ Public NotInheritable Class ClsDrive
         Loop
         Dim vFormat As String
         ' Zero needs its own text because "#.##" prints nothing for 0.
-        If pSize.Equals(Convert.ToUInt64(0)) Then
+        If pSize.Equals(0UL) Then
             vFormat = "0"
         Else
             vFormat = Format(Convert.ToDouble(pSize) / (Math.Pow(1024, vCount)), "#.##")
@@ -302,7 +301,7 @@ Public NotInheritable Class ClsDrive
                 ' Beyond Po only the unit exponent is appended.
                 vFormat = vFormat & " " & vCount
         End Select
-        Return CStr(vFormat)
+        Return vFormat
     End Function
 
     ''' <summary>
@@ -335,7 +334,7 @@ Public NotInheritable Class ClsDrive
             Case Else
                 vFormat = vFormat & " " & vCount
         End Select
-        Return CStr(vFormat)
+        Return vFormat
     End Function
 
     ''' <summary>
@@ -368,7 +367,7 @@ Public NotInheritable Class ClsDrive
             Case Else
                 vFormat = vFormat & " 2^" & vCount
         End Select
-        Return CStr(vFormat)
+        Return vFormat
     End Function
 
     ''' <summary>
@@ -400,8 +399,7 @@ Public NotInheritable Class ClsDrive
             If TypeOf vThread Is ClsDrive Then
                 If Convert.ToInt64(CType(vThread, ClsDrive).GetFreeSpace()) > pFileSize Then
                     If CType(vThread, ClsDrive).mCopy Is Nothing Then
-                        vRet = CType(vThread, ClsDrive)
-                        Return vRet
+                        Return CType(vThread, ClsDrive)
                     Else
                         If vRet Is Nothing Then
                             vRet = CType(vThread, ClsDrive)
