@@ -102,7 +102,7 @@ Public NotInheritable Class ClsAnalyse
                         liTotalFileSize = Convert.ToUInt64(lFile.Length)
                         For Each lThread As ClsBaseThread In msLstThreads
                             If TypeOf lThread Is ClsDrive Then
-                                Dim liFreeSpace As ULong = (CType(lThread, ClsDrive).GetFreeSpace(True))
+                                Dim liFreeSpace As ULong = CType(lThread, ClsDrive).GetFreeSpace(True)
                                 If liFreeSpace.CompareTo(liTotalFileSize) >= 0 Then
                                     lFile.FileName = ""
                                     Exit For

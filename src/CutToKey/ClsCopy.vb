@@ -51,7 +51,7 @@ Public NotInheritable Class ClsCopy
     Public Sub MoveFile()
         'Récupération du chemin du fichier source formatté pour la destination
         Dim lDestFile As String = mDriveDest.DriveLetter.Substring(0, 1) & mFileSrc.FileName.Substring(1)
-        MakeSurePath(lDestFile.Substring(0, lDestFile.LastIndexOf("\".ToCharArray)).TrimEnd("\".ToCharArray))
+        MakeSurePath(lDestFile.Substring(0, lDestFile.LastIndexOf("\")).TrimEnd("\".ToCharArray))
         ' Reads four clusters at a time, e.g. 4096-byte clusters give 16384 bytes.
         Dim liBufferSize As Integer = mDriveDest.GetClusterSize("") * 4
         Dim lBytes(liBufferSize - 1) As Byte
@@ -104,7 +104,7 @@ Public NotInheritable Class ClsCopy
     ''' </summary>
     Private Sub MakeSurePath(ByVal pPath As String)
         If pPath.Length > 3 Then
-            Dim lParentDir As String = pPath.Substring(0, pPath.LastIndexOf("\".ToCharArray)).TrimEnd("\".ToCharArray)
+            Dim lParentDir As String = pPath.Substring(0, pPath.LastIndexOf("\")).TrimEnd("\".ToCharArray)
             If Not New DirectoryInfo(lParentDir).Exists Then MakeSurePath(lParentDir)
             If New DirectoryInfo(lParentDir).Exists Then
                 Try
