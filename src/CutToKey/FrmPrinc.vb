@@ -51,21 +51,21 @@ Public Class FrmPrinc
             End If
             e.Cancel = True
         Else
-            Dim mClsTh As ClsBaseThread
-            For Each mClsTh In ClsBaseThread.msLstThreads
+            Dim lThread As ClsBaseThread
+            For Each lThread In ClsBaseThread.msLstThreads
                 ' Only drive threads that hold a file and are still running block the close. Idle
                 ' ones are stopped later in FrmPrinc_Closed.
-                If TypeOf mClsTh Is ClsDrive AndAlso ((DirectCast(mClsTh, ClsDrive).FileToMove <> "") And mClsTh.ThreadRun) Then
-                    If MessageBox.Show("Le thread de gestion du lecteur " & DirectCast(mClsTh, ClsDrive).DriveLetter & " est entrain de traiter une copie ou est ""planté""." & _
+                If TypeOf lThread Is ClsDrive AndAlso ((DirectCast(lThread, ClsDrive).FileToMove <> "") And lThread.ThreadRun) Then
+                    If MessageBox.Show("Le thread de gestion du lecteur " & DirectCast(lThread, ClsDrive).DriveLetter & " est entrain de traiter une copie ou est ""planté""." & _
                         Environment.NewLine & "Voulez-vous essayer de l'arrêter ?", "Fermeture de l'application", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
-                        mClsTh.StopThread(False)
+                        lThread.StopThread(False)
                         ' Polls every 10 ms for at most 5000 ms. A thread still running after that
                         ' cancels the close, so no copy is cut off silently.
-                        Dim Ik As Integer = Environment.TickCount
-                        While ((Ik + 5000) > Environment.TickCount And mClsTh.ThreadRun)
+                        Dim lStart As Integer = Environment.TickCount
+                        While ((lStart + 5000) > Environment.TickCount And lThread.ThreadRun)
                             Thread.Sleep(10)
                         End While
-                        If mClsTh.ThreadRun Then
+                        If lThread.ThreadRun Then
                             MessageBox.Show("Le thread ne s'est pa arrêté durant les 5 secondes attributées à cela." & Environment.NewLine & "Annulation de la fermeture.", "Fermeture de l'application", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             e.Cancel = True
                             Exit Sub
@@ -103,9 +103,9 @@ Public Class FrmPrinc
             ' same target, and a drive already added cannot be added twice.
             Dim lstr_Letter As String = CmbLect.Text.ToLower.Substring(0, 1)
             If mThreads.Count = 0 Then Exit Sub
-            Dim mDrive As ClsDrive
-            For Each mDrive In mThreads
-                If mDrive.DriveLetter.ToLower.Substring(0, 1) = lstr_Letter Then
+            Dim lDrive As ClsDrive
+            For Each lDrive In mThreads
+                If lDrive.DriveLetter.ToLower.Substring(0, 1) = lstr_Letter Then
                     CmdLectAdd.Enabled = False
                     Exit Sub
                 End If
@@ -129,9 +129,9 @@ Public Class FrmPrinc
 
     '---------------------------------------------------------------------------------------------------
     Private Sub CmdLectAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdLectAdd.Click
-        Dim mDrive As New ClsDrive(CmbLect.Text, mList)
-        LstLect.Items.Add(mDrive)
-        mThreads.Add(mDrive)
+        Dim lDrive As New ClsDrive(CmbLect.Text, mList)
+        LstLect.Items.Add(lDrive)
+        mThreads.Add(lDrive)
         ' Minimum is raised before Maximum is set. NumericUpDown moves the other bound when the
         ' two cross, so the range always ends as 1 to the number of targets.
         UDCopy.Minimum = 1
@@ -146,25 +146,25 @@ Public Class FrmPrinc
     Private Sub CmdLectRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdLectRemove.Click
         Dim i As Integer = LstLect.SelectedIndex
         If i <> -1 Then
-            Dim m_StrDrv As ClsDrive = Nothing, m_DstDrv As ClsDrive = Nothing
-            For Each m_StrDrv In mThreads
+            Dim lDrive As ClsDrive = Nothing, lRemoved As ClsDrive = Nothing
+            For Each lDrive In mThreads
                 ' A target with an empty letter is stopped and removed first, whatever is
                 ' selected.
-                If m_StrDrv.DriveLetter = "" Then
-                    m_StrDrv.StopThread(False)
-                    m_DstDrv = m_StrDrv
+                If lDrive.DriveLetter = "" Then
+                    lDrive.StopThread(False)
+                    lRemoved = lDrive
                     Exit For
-                ElseIf m_StrDrv.DriveLetter.ToLower.Substring(0, 1) = LstLect.Items(i).ToString.ToLower.Substring(0, 1) Then
+                ElseIf lDrive.DriveLetter.ToLower.Substring(0, 1) = LstLect.Items(i).ToString.ToLower.Substring(0, 1) Then
                     ' A target that is moving a file is never removed. The click does nothing
                     ' until that copy ends.
-                    If m_StrDrv.FileToMove <> "" Then Exit Sub
-                    m_StrDrv.StopThread(False)
-                    m_DstDrv = m_StrDrv
+                    If lDrive.FileToMove <> "" Then Exit Sub
+                    lDrive.StopThread(False)
+                    lRemoved = lDrive
                     Exit For
                 End If
             Next
-            If m_DstDrv Is Nothing Then Exit Sub
-            mThreads.Remove(m_DstDrv)
+            If lRemoved Is Nothing Then Exit Sub
+            mThreads.Remove(lRemoved)
             LstLect.Items.RemoveAt(i)
             CmdLectRemove.Enabled = False
             If LstLect.Items.Count > 0 Then
@@ -269,13 +269,13 @@ Public Class FrmPrinc
     Private Sub CmdStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdStart.Click
         If mAnalyse.CanStopApp Then
             ' Sources are joined with ";". For example, "C:\A" and "D:\B" give "C:\A;D:\B".
-            Dim lstr_St As String = ""
-            Dim s As String = ""
-            For Each lstr_St In LstPath.Items
-                If s <> "" Then s &= ";"
-                s &= lstr_St
+            Dim lstr_Path As String = ""
+            Dim lstr_Paths As String = ""
+            For Each lstr_Path In LstPath.Items
+                If lstr_Paths <> "" Then lstr_Paths &= ";"
+                lstr_Paths &= lstr_Path
             Next
-            mLstDir.Path = s
+            mLstDir.Path = lstr_Paths
             mLstDir.ExtExclude = ""
             mLstDir.ExtInclude = "*.*"
             mLstDir.SRep = True
@@ -284,8 +284,8 @@ Public Class FrmPrinc
             ' Pumps messages for 2.5 s while forcing DoAnalyse back on and both buttons off.
             ' Without this, the timer tick could re-enable Start before the scan has produced
             ' anything.
-            Dim i As Integer = Environment.TickCount
-            While (i + 2500) > Environment.TickCount
+            Dim lStart As Integer = Environment.TickCount
+            While (lStart + 2500) > Environment.TickCount
                 Application.DoEvents()
                 If Not mAnalyse.DoAnalyse Then mAnalyse.DoAnalyse = True
                 CmdRestart.Enabled = False
@@ -329,13 +329,13 @@ Public Class FrmPrinc
                 mList.Clear()
             End SyncLock
         End While
-        Dim lstr_St As String = ""
-        Dim s As String = ""
-        For Each lstr_St In LstPath.Items
-            If s <> "" Then s &= ";"
-            s &= lstr_St
+        Dim lstr_Path As String = ""
+        Dim lstr_Paths As String = ""
+        For Each lstr_Path In LstPath.Items
+            If lstr_Paths <> "" Then lstr_Paths &= ";"
+            lstr_Paths &= lstr_Path
         Next
-        mLstDir.Path = s
+        mLstDir.Path = lstr_Paths
         mLstDir.ExtExclude = ""
         mLstDir.ExtInclude = "*.*"
         mLstDir.SRep = True
@@ -343,8 +343,8 @@ Public Class FrmPrinc
         ' Set before the wait loop too, so the first tick already shows the scan state.
         mAnalyse.DoAnalyse = True
 
-        Dim i As Integer = Environment.TickCount
-        While (i + 2500) > Environment.TickCount
+        Dim lStart As Integer = Environment.TickCount
+        While (lStart + 2500) > Environment.TickCount
             Application.DoEvents()
             If Not mAnalyse.DoAnalyse Then mAnalyse.DoAnalyse = True
             CmdRestart.Enabled = False
@@ -378,9 +378,9 @@ Public Class FrmPrinc
                     ' Walks from the last key to the first, so the list shows the highest key at
                     ' the top.
                     For v = HCopie.Count - 1 To 0 Step -1
-                        Dim mFile As TFile = DirectCast(HCopie.GetValueList.Item(v), TFile)
-                        t_Size += mFile.Length
-                        LstFile.Items.Add(ClsDrive.GetSize(mFile.Length) & " " & mFile.FileName)
+                        Dim lFile As TFile = DirectCast(HCopie.GetValueList.Item(v), TFile)
+                        t_Size += lFile.Length
+                        LstFile.Items.Add(ClsDrive.GetSize(lFile.Length) & " " & lFile.FileName)
                     Next
                     ' The Tag holds the template. "%1" takes the file count and "%2" the formatted
                     ' total size. For example, 12 files give "Liste des fichiers : 12, " followed
@@ -395,8 +395,8 @@ Public Class FrmPrinc
                     t_Size = 0
                     SyncLock mList
                         For i As Integer = mList.Count - 1 To 0 Step -1
-                            Dim mFile As TFile = DirectCast(mList.GetValueList.Item(i), TFile)
-                            t_Size += mFile.Length
+                            Dim lFile As TFile = DirectCast(mList.GetValueList.Item(i), TFile)
+                            t_Size += lFile.Length
                         Next
                     End SyncLock
                     GPFile.Text = GPFile.Tag.ToString.Replace("%1", CType(mList.Count, String)).Replace("%2", ClsDrive.GetSize(t_Size))
@@ -414,21 +414,21 @@ Public Class FrmPrinc
             ' The copy view is rebuilt on every tick. Only copy threads with an existing current
             ' file appear.
             LstCopy.Items.Clear()
-            Dim mClsBT As ClsBaseThread
-            For Each mClsBT In ClsBaseThread.msLstThreads
-                If TypeOf mClsBT Is ClsCopy Then
-                    Dim mClsCopy As ClsCopy = DirectCast(mClsBT, ClsCopy)
-                    Dim mFTo As TFile = mClsCopy.ActFileCopy
-                    If mFTo.IsExist() Then
-                        Dim mItm As ListViewItem = LstCopy.Items.Add(mClsCopy.ActFileCopy.FileName)
-                        With mItm.SubItems
-                            .Add(ClsDrive.GetSize(mClsCopy.TotalFileSize))
-                            .Add(mClsCopy.Drive.DriveLetter)
+            Dim lThread As ClsBaseThread
+            For Each lThread In ClsBaseThread.msLstThreads
+                If TypeOf lThread Is ClsCopy Then
+                    Dim lCopy As ClsCopy = DirectCast(lThread, ClsCopy)
+                    Dim lCopied As TFile = lCopy.ActFileCopy
+                    If lCopied.IsExist() Then
+                        Dim lItem As ListViewItem = LstCopy.Items.Add(lCopy.ActFileCopy.FileName)
+                        With lItem.SubItems
+                            .Add(ClsDrive.GetSize(lCopy.TotalFileSize))
+                            .Add(lCopy.Drive.DriveLetter)
                             ' Percentage of the current file. For example, 256 bytes done out of
                             ' 1024 gives 25.
-                            .Add(Format((mClsCopy.ElapsedFileSize * 100 / mClsCopy.TotalFileSize), "##0.#") & "%")
-                            .Add(ClsDrive.GetSize(mClsCopy.ElapsedFileSize) & "/" & ClsDrive.GetSize(mClsCopy.TotalFileSize))
-                            .Add(ClsDrive.GetSize(mClsCopy.Debit) & "/s")
+                            .Add(Format((lCopy.ElapsedFileSize * 100 / lCopy.TotalFileSize), "##0.#") & "%")
+                            .Add(ClsDrive.GetSize(lCopy.ElapsedFileSize) & "/" & ClsDrive.GetSize(lCopy.TotalFileSize))
+                            .Add(ClsDrive.GetSize(lCopy.Debit) & "/s")
                         End With
                     End If
                 End If
@@ -436,18 +436,18 @@ Public Class FrmPrinc
 
             ' Clearing the list resets the selection, so the index is kept and put back
             ' afterwards.
-            Dim i_S As Integer = LstLect.SelectedIndex
+            Dim lSelected As Integer = LstLect.SelectedIndex
             t_Size = 0
             LstLect.Items.Clear()
-            Dim mDrv As ClsDrive
-            For Each mDrv In mThreads
-                LstLect.Items.Add(mDrv)
+            Dim lDrive As ClsDrive
+            For Each lDrive In mThreads
+                LstLect.Items.Add(lDrive)
                 ' Total free space of all targets, shown in the destination group title through
                 ' "%1".
-                t_Size += System.Convert.ToInt64(mDrv.GetFreeSpace(False))
+                t_Size += System.Convert.ToInt64(lDrive.GetFreeSpace(False))
             Next
             GPDest.Text = GPDest.Tag.ToString.Replace("%1", ClsDrive.GetSize(t_Size))
-            LstLect.SelectedIndex = i_S
+            LstLect.SelectedIndex = lSelected
 
             ' Derives the Start/Restart state and the animation from three inputs: the lists
             ' filled, the analysis stoppable and the analysis running. The order of the tests
@@ -475,7 +475,7 @@ Public Class FrmPrinc
                     Anim.Etat = CtlAnim.EEtat.Wait
                 End If
             End If
-        Catch e_e As Exception
+        Catch ex As Exception
         End Try
     End Sub 'TimerRefresh_Tick
     '---------------------------------------------------------------------------------------------------
@@ -486,8 +486,8 @@ Public Class FrmPrinc
     '---------------------------------------------------------------------------------------------------
     Private Sub CmdAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdAbout.Click
         ' ouvre la fenetre ABOUT
-        Dim mForm As New FrmAbout
-        mForm.ShowDialog()
+        Dim lForm As New FrmAbout
+        lForm.ShowDialog()
     End Sub 'CmdAbout_Click
     '---------------------------------------------------------------------------------------------------
 
