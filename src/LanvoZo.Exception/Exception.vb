@@ -82,7 +82,7 @@ Public NotInheritable Class ClsDescriptions
 
     Public Function GetDescription(ByVal pObj As Object) As String Implements IException.GetDescription
         Dim ii As Integer
-        Dim lscol As Object
+        Dim lItem As Object
         Dim lsRet As String = ""
 
         If TypeOf pObj Is String Then
@@ -91,16 +91,16 @@ Public NotInheritable Class ClsDescriptions
             ' The element type shown is that of the first element, not the array's declared
             ' type. For example, an Object() whose first item is "a" reports System.String.
             ' An empty array, or one whose first element is Nothing, reports its declared type.
-            lscol = CType(pObj, Array).Cast(Of Object).FirstOrDefault()
-            lsRet = "Array de " + If(lscol Is Nothing, pObj.GetType.GetElementType, lscol.GetType).FullName + VbCrLf
+            lItem = CType(pObj, Array).Cast(Of Object).FirstOrDefault()
+            lsRet = "Array de " + If(lItem Is Nothing, pObj.GetType.GetElementType, lItem.GetType).FullName + VbCrLf
             lsRet += "    Length = " + CType(pObj, Array).Length.ToString + VbCrLf
             lsRet += "    Eléments :"
             ii = 0
             ' Enumerating also lists the elements of an array of several dimensions, row by row.
-            For Each lscol In CType(pObj, Array)
+            For Each lItem In CType(pObj, Array)
                 ' Each element goes back through the full describer search, so nested
                 ' collections and exceptions are described recursively.
-                lsRet += VbCrLf + "    " + ii.ToString + ":" + Description(lscol)
+                lsRet += VbCrLf + "    " + ii.ToString + ":" + Description(lItem)
                 ii += 1
             Next
         ElseIf TypeOf pObj Is ArrayList Then
@@ -113,8 +113,8 @@ Public NotInheritable Class ClsDescriptions
         ElseIf TypeOf pObj Is IEnumerable Then
             lsRet = "IEnumerable"
             ii = 0
-            For Each lscol In CType(pObj, IEnumerable)
-                lsRet += VbCrLf + "    " + ii.ToString + " : " + Description(lscol)
+            For Each lItem In CType(pObj, IEnumerable)
+                lsRet += VbCrLf + "    " + ii.ToString + " : " + Description(lItem)
                 ii += 1
             Next
         ElseIf TypeOf pObj Is IEnumerator Then
@@ -145,7 +145,7 @@ Public NotInheritable Class ClsDescriptions
 
 
     ''' <summary>
-    ''' Retrun description of an exception
+    ''' Returns description of an exception
     ''' </summary>
     ''' <param name="pEx">Exception</param>
     ''' <param name="pParams">Parameters of the exception</param>
@@ -180,7 +180,7 @@ Public NotInheritable Class ClsDescriptions
     End Function
 
     ''' <summary>
-    ''' Retrun description of an object
+    ''' Returns description of an object
     ''' </summary>
     ''' <param name="pObj">Object</param>
     ''' <returns>Description of the object</returns>
@@ -211,7 +211,7 @@ Public NotInheritable Class ClsDescriptions
     End Function
 
     ''' <summary>
-    ''' Retrun details of an exception
+    ''' Returns details of an exception
     ''' </summary>
     ''' <param name="pEx">Exception</param>
     ''' <param name="pParams">Exception parameters</param>
@@ -246,18 +246,18 @@ Public NotInheritable Class ClsDescriptions
     Private Overloads Shared Function Description(ByVal pEx As System.Exception, ByVal pParams As ColParams, ByVal pAssemb As [Assembly]) As String
 
         Dim lsRet As String = ""
-        Dim lcsharp As [System].Type
+        Dim lType As [System].Type
         Dim lIexc As IException = Nothing
 
-        For Each lcsharp In GetTypes(pAssemb)
+        For Each lType In GetTypes(pAssemb)
             ' The interface is matched by name, ignoring case, so an IException from another
             ' namespace also matches. That case fails the cast below and is skipped.
-            If lcsharp.GetInterface("IException", True) IsNot Nothing And lcsharp.IsClass Then
+            If lType.GetInterface("IException", True) IsNot Nothing And lType.IsClass Then
                 Try
                     ' A new instance is created for each matching type on every call. A type
                     ' with no public parameterless constructor, or an abstract one, throws
                     ' here and is skipped.
-                    lIexc = CType(pAssemb.CreateInstance(lcsharp.ToString()), IException)
+                    lIexc = CType(pAssemb.CreateInstance(lType.ToString()), IException)
                     lsRet = lIexc.GetDescription(pEx, pParams)
                     lIexc = Nothing
                 Catch ex As System.Exception
@@ -276,13 +276,13 @@ Public NotInheritable Class ClsDescriptions
     Private Overloads Shared Function Description(ByVal pObj As Object, ByVal pAssemb As [Assembly]) As String
 
         Dim lsRet As String = ""
-        Dim lcsharp As [System].Type
+        Dim lType As [System].Type
         Dim lIexc As IException = Nothing
 
-        For Each lcsharp In GetTypes(pAssemb)
-            If lcsharp.GetInterface("IException", True) IsNot Nothing And lcsharp.IsClass Then
+        For Each lType In GetTypes(pAssemb)
+            If lType.GetInterface("IException", True) IsNot Nothing And lType.IsClass Then
                 Try
-                    lIexc = CType(pAssemb.CreateInstance(lcsharp.ToString()), IException)
+                    lIexc = CType(pAssemb.CreateInstance(lType.ToString()), IException)
                     lsRet = lIexc.GetDescription(pObj)
                     lIexc = Nothing
                 Catch ex As System.Exception
@@ -301,13 +301,13 @@ Public NotInheritable Class ClsDescriptions
     Private Overloads Shared Function Detail(ByVal pEx As System.Exception, ByVal pParams As ColParams, ByVal pAssemb As [Assembly]) As String
 
         Dim lsRet As String = ""
-        Dim lcsharp As [System].Type
+        Dim lType As [System].Type
         Dim lIexc As IException = Nothing
 
-        For Each lcsharp In GetTypes(pAssemb)
-            If lcsharp.GetInterface("IException", True) IsNot Nothing And lcsharp.IsClass Then
+        For Each lType In GetTypes(pAssemb)
+            If lType.GetInterface("IException", True) IsNot Nothing And lType.IsClass Then
                 Try
-                    lIexc = CType(pAssemb.CreateInstance(lcsharp.ToString()), IException)
+                    lIexc = CType(pAssemb.CreateInstance(lType.ToString()), IException)
                     lsRet = lIexc.GetDetail(pEx, pParams)
                     lIexc = Nothing
                 Catch ex As System.Exception

@@ -199,7 +199,7 @@ Public Class FrmShowError
       End With
    End Function
 
-   Private Sub FrmError_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+   Private Sub FrmShowError_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
       CmdShowDetail.Image = ImgDetail.Images(0)
       ' The dialog starts collapsed. The detail pane appears only when the form grows to
       ' MaximumSize.
@@ -207,7 +207,7 @@ Public Class FrmShowError
       IsOpen = True
    End Sub
 
-   Private Sub FrmError_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+   Private Sub FrmShowError_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
       ' A zero handle means no icon was loaded. Resetting it afterwards prevents a second
       ' DestroyIcon.
       If mIcon <> 0 Then
@@ -243,7 +243,7 @@ Public Class FrmShowError
    End Sub
 
    Private Sub Cmd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdOK.Click, CmdCancel.Click, CmdYes.Click, CmdNo.Click, CmdIgnore.Click, CmdAbort.Click, CmdRetry.Click
-      Dim lCmdName As String = CType(CType(sender, Button).Name, String).ToLower
+      Dim lCmdName As String = CType(sender, Button).Name.ToLower
       ' Drops the three-letter "cmd" prefix, so "CmdRetry" becomes "retry". Renaming a button
       ' breaks this mapping and the click returns None.
       lCmdName = lCmdName.Substring(3, lCmdName.Length - 3)
