@@ -19,7 +19,7 @@ Public Class ClsAnneau
     Private Sub New()
         'Constructeur par defaut
     End Sub
-    Private Sub new(ByRef Obj As ClsAnneau)
+    Private Sub New(ByRef Obj As ClsAnneau)
         'Constructeur de copie
     End Sub
     ''' <summary>
@@ -281,40 +281,40 @@ Public NotInheritable Class ClsFifoFile
     ''' <summary>
     ''' Permet la sauvgarde d'un fichhier dans la pile
     ''' </summary>
-    ''' <param name="pStr">Objet de type File</param>
+    ''' <param name="pFile">Objet de type File</param>
     ''' <remarks></remarks>
-    Public Overloads Sub PushData(ByVal pStr As TFile)
-        MyBase.PushData(pStr)
+    Public Overloads Sub PushData(ByVal pFile As TFile)
+        MyBase.PushData(pFile)
     End Sub
     ''' <summary>
     ''' Permet la sauvgarde d'un fichhier dans la pile
     ''' </summary>
-    ''' <param name="pStr">Objet de type FileInfo</param>
+    ''' <param name="pFile">Objet de type FileInfo</param>
     ''' <remarks></remarks>
-    Public Overloads Sub PushData(ByRef pStr As FileInfo)
+    Public Overloads Sub PushData(ByRef pFile As FileInfo)
         ' Only FullName is kept, and the FileInfo itself is not stored.
-        Call PushData(New TFile(pStr.FullName))
+        Call PushData(New TFile(pFile.FullName))
     End Sub
     ''' <summary>
     ''' Permet la sauvgarde de plusieurs fichiers dans la pile
     ''' </summary>
-    ''' <param name="pStr">Table de fichier de typer File</param>
+    ''' <param name="pFiles">Table de fichier de typer File</param>
     ''' <remarks></remarks>
-    Public Overloads Sub PushData(ByRef pStr() As TFile)
+    Public Overloads Sub PushData(ByRef pFiles() As TFile)
         Dim Index As Integer
-        For Index = 0 To pStr.GetUpperBound(0)
-            PushData(pStr(Index))
+        For Index = 0 To pFiles.GetUpperBound(0)
+            PushData(pFiles(Index))
         Next
     End Sub
     ''' <summary>
     ''' Permet la sauvgarde de plusieurs fichiers dans la pile
     ''' </summary>
-    ''' <param name="pStr">Table de fichier de typer FileInfo</param>
+    ''' <param name="pFiles">Table de fichier de typer FileInfo</param>
     ''' <remarks></remarks>
-    Public Overloads Sub PushData(ByRef pStr() As FileInfo)
+    Public Overloads Sub PushData(ByRef pFiles() As FileInfo)
         Dim Index As Integer
-        For Index = 0 To pStr.GetUpperBound(0)
-            PushData(pStr(Index))
+        For Index = 0 To pFiles.GetUpperBound(0)
+            PushData(pFiles(Index))
         Next
     End Sub
     ''' <summary>
@@ -324,14 +324,14 @@ Public NotInheritable Class ClsFifoFile
     ''' <returns>Retourne la prochaine donnée à traiter, ou Nothing</returns>
     ''' <remarks>On prendra l'habitude de tester si la valeur retournée est Nothing</remarks>
     Public Shadows Function PopData(Optional ByVal DelData As Boolean = True) As TFile
-        Dim TStr As Object
-        TStr = MyBase.PopData(DelData)
+        Dim TObj As Object
+        TObj = MyBase.PopData(DelData)
         ' An empty queue gives New TFile(""). Callers detect this by testing for an empty
         ' FileName.
-        If IsNothing(TStr) Then
+        If IsNothing(TObj) Then
             Return New TFile("")
         Else
-            Return CType(TStr, TFile)
+            Return CType(TObj, TFile)
         End If
     End Function
 
@@ -387,41 +387,41 @@ Public NotInheritable Class ClsFifoPath
     ''' <summary>
     ''' Permet la sauvgarde d'un chemin dans la pile
     ''' </summary>
-    ''' <param name="pStr">Objet de type Path</param>
+    ''' <param name="pPath">Objet de type Path</param>
     ''' <remarks></remarks>
-    Public Overloads Sub PushData(ByVal pStr As TPath)
-        MyBase.PushData(pStr)
+    Public Overloads Sub PushData(ByVal pPath As TPath)
+        MyBase.PushData(pPath)
     End Sub
     ''' <summary>
     ''' Permet la sauvgarde d'un chemin dans la pile
     ''' </summary>
-    ''' <param name="pStr">Objet de type DirectoryInfo</param>
+    ''' <param name="pPath">Objet de type DirectoryInfo</param>
     ''' <remarks></remarks>
-    Public Overloads Sub PushData(ByRef pStr As DirectoryInfo)
+    Public Overloads Sub PushData(ByRef pPath As DirectoryInfo)
         ' DirectoryInfo.FullName is passed to the TPath constructor, which stores it unchanged.
         ' Only the Path setter adds a trailing backslash.
-        Call PushData(New TPath(pStr.FullName))
+        Call PushData(New TPath(pPath.FullName))
     End Sub
     ''' <summary>
     ''' Permet la sauvgarde de plusieurs chemins dans la pile
     ''' </summary>
-    ''' <param name="pStr">Table de chemin de typer Path</param>
+    ''' <param name="pPaths">Table de chemin de typer Path</param>
     ''' <remarks></remarks>
-    Public Overloads Sub PushData(ByRef pStr() As TPath)
+    Public Overloads Sub PushData(ByRef pPaths() As TPath)
         Dim Index As Integer
-        For Index = 0 To pStr.GetUpperBound(0)
-            PushData(pStr(Index))
+        For Index = 0 To pPaths.GetUpperBound(0)
+            PushData(pPaths(Index))
         Next
     End Sub
     ''' <summary>
     ''' Permet la sauvgarde de plusieurs chemins dans la pile
     ''' </summary>
-    ''' <param name="pStr">Table de chemin de typer DirectoryInfo</param>
+    ''' <param name="pPaths">Table de chemin de typer DirectoryInfo</param>
     ''' <remarks></remarks>
-    Public Overloads Sub PushData(ByRef pStr() As DirectoryInfo)
+    Public Overloads Sub PushData(ByRef pPaths() As DirectoryInfo)
         Dim Index As Integer
-        For Index = 0 To pStr.GetUpperBound(0)
-            PushData(pStr(Index))
+        For Index = 0 To pPaths.GetUpperBound(0)
+            PushData(pPaths(Index))
         Next
     End Sub
     ''' <summary>
@@ -431,14 +431,14 @@ Public NotInheritable Class ClsFifoPath
     ''' <returns>Retourne la prochaine donnée à traiter, ou Nothing</returns>
     ''' <remarks>On prendra l'habitude de tester si la valeur retournée est Nothing</remarks>
     Public Shadows Function PopData(Optional ByVal DelData As Boolean = True) As TPath
-        Dim TStr As Object
-        TStr = MyBase.PopData(DelData)
-        If IsNothing(TStr) Then
+        Dim TObj As Object
+        TObj = MyBase.PopData(DelData)
+        If IsNothing(TObj) Then
             ' An empty queue gives New TPath(""). ClsScandir treats an empty Path as the end of
             ' the folder queue.
             Return New TPath("")
         Else
-            Return CType(TStr, TPath)
+            Return CType(TObj, TPath)
         End If
     End Function
 
@@ -449,12 +449,11 @@ Public NotInheritable Class ClsFifoPath
     Public Sub Sorted()
         'Tentative de vérouillage
         SyncLock mPile
-            Dim ObjQueue As Queue = mPile
             'Controle la longueur 
-            If ObjQueue.Count = 0 Then Exit Sub
+            If mPile.Count = 0 Then Exit Sub
             Dim Key As TPath
             Dim Lst As SortedList = New SortedList
-            With ObjQueue
+            With mPile
                 Do While .Count > 0
                     Key = CType(.Dequeue, TPath)
                     ' The key is the lowercase Path, so folders sort without regard to case. A
@@ -859,7 +858,6 @@ Public NotInheritable Class ClsScandir
 
             End Try
         Finally
-            ProbeName = Nothing
             If Not IsNothing(ProbeName) Then ProbeName.Clear()
             If Not IsNothing(Lstfile) Then Lstfile.Clear()
             ProbeName = Nothing

@@ -134,15 +134,15 @@ Public Structure TFile
             ' reader holds open is hashed too.
             iStream = New System.IO.FileStream(mFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
             Dim md5hash As New System.Security.Cryptography.MD5CryptoServiceProvider()
-            Dim m() As Byte = md5hash.ComputeHash(iStream)
+            Dim mHash() As Byte = md5hash.ComputeHash(iStream)
             mMD5 = ""
-            For i As Integer = 0 To m.Length - 1
+            For i As Integer = 0 To mHash.Length - 1
                 ' Pad bytes below 16 with a leading zero so the result is always 32 uppercase
                 ' hex digits.
-                If m(i) > 15 Then
-                    mMD5 = mMD5 & Hex(m(i))
+                If mHash(i) > 15 Then
+                    mMD5 = mMD5 & Hex(mHash(i))
                 Else
-                    mMD5 = mMD5 & "0" & Hex(m(i))
+                    mMD5 = mMD5 & "0" & Hex(mHash(i))
                 End If
             Next
             iStream.Close()
